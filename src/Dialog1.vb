@@ -28,8 +28,11 @@ Public Class Dialog1
 
     '释放窗体占用内存
     Private Sub ReduceMemory()
-        Process.GetCurrentProcess().MinWorkingSet = New IntPtr(5)
-        Process.GetCurrentProcess().MinWorkingSet = New IntPtr(5)
+        Try
+            Process.GetCurrentProcess().MinWorkingSet = New IntPtr(5)
+            Process.GetCurrentProcess().MinWorkingSet = New IntPtr(5)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click

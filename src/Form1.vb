@@ -363,11 +363,15 @@ Public Class Form1
 
 #Region "Reduce Memory ---------------- Private Sub ReduceMemory"
     Private Sub ReduceMemory()
-        Dim MyProcess As Process = Process.GetCurrentProcess()
-        MyProcess.MinWorkingSet = New IntPtr(5)
-        Dim p As Process
-        p = Process.GetCurrentProcess()
-        p.MinWorkingSet = New IntPtr(5)
+        Try
+            Dim MyProcess As Process = Process.GetCurrentProcess()
+            MyProcess.MinWorkingSet = New IntPtr(5)
+            Dim p As Process
+            p = Process.GetCurrentProcess()
+            p.MinWorkingSet = New IntPtr(5)
+        Catch ex As Exception
+
+        End Try
     End Sub
 
 #End Region

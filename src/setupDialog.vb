@@ -246,10 +246,13 @@ Public Class setupDialog
         End Try
     End Function
     Private Sub ReduceMemory()  '申请系统ReduceMemory以减少占用的内存
-        Dim h As Process = Process.GetCurrentProcess()
-        h.MinWorkingSet = New System.IntPtr(5)
-        h = Process.GetCurrentProcess()
-        h.MinWorkingSet = New System.IntPtr(5)
+        Try
+            Dim h As Process = Process.GetCurrentProcess()
+            h.MinWorkingSet = New System.IntPtr(5)
+            h = Process.GetCurrentProcess()
+            h.MinWorkingSet = New System.IntPtr(5)
+        Catch ex As Exception
+        End Try
     End Sub
     Private Sub TestLoginQQ()
         Dim wb As New wb.WB("YOUR_APP_KEY")
@@ -306,6 +309,15 @@ Public Class setupDialog
     Private Sub tbQQpwd_MouseDown(sender As Object, e As MouseEventArgs) Handles tbQQpwd.MouseDown
         tbQQpwd.Text = ""
         BlnQQpwdChanged = True
+    End Sub
+    ''' <summary>
+    ''' After a check found a new version, a click on its "点击下载" line opens the update page.
+    ''' </summary>
+    Private Sub lbLogSetUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Try
+            If lbLogSetUp.Text.StartsWith("点击下载") Then Process.Start("http://update.example/kk_index.html")
+        Catch ex As Exception
+        End Try
     End Sub
     Private Sub CheckNew()
         UpdateUI("lblogsetup", "正在检查最新版本,请等待")
