@@ -141,7 +141,7 @@ Public Class Form1
             '----------登录后自动刷新-------------
             ReduceMemory()
             Timer1.Interval = inif.IntRefresh * 1000 'unit "ms"
-            Timer1.Start()
+            Me.Invoke(New MethodInvoker(AddressOf Timer1.Start)) 'a timer started on this thread would never tick under Mono
             Me.BlnRefresh = False
         Catch ex As Exception
             Log(ex.ToString)

@@ -17,7 +17,7 @@ Public Module WeiboServer
     Public Accounts As New List(Of Account)
     Private Sessions As New Dictionary(Of String, Account)
     Private Pictures As New List(Of Byte())
-    Private Posts As New List(Of String)
+    Public Posts As New List(Of String)
     Private Videos As New List(Of String)
     Private Root As String = AppDomain.CurrentDomain.BaseDirectory
 
@@ -44,7 +44,7 @@ Public Module WeiboServer
         Do
             Dim ctx As HttpListenerContext = listener.GetContext
             Try
-                Console.WriteLine(ctx.Request.HttpMethod & " " & ctx.Request.Url.ToString)
+                Console.WriteLine(ctx.Request.HttpMethod & " " & ctx.Request.RawUrl)
                 Answer(ctx)
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
