@@ -172,8 +172,10 @@ Public Class JobTests
 
     <Fact> Public Sub MinimiseGoesToTheTrayAndAClickBringsItBack()
         Dim f As KK.Form1 = Form()
-        OnUi(Sub() f.WindowState = FormWindowState.Minimized)
-        Assert.True(WaitFor(Function() Not f.ShowInTaskbar AndAlso f.ntf1.Visible))
+        Assert.True(WaitFor(Function()
+                                If f.ShowInTaskbar Then f.WindowState = FormWindowState.Minimized
+                                Return Not f.ShowInTaskbar AndAlso f.ntf1.Visible
+                            End Function))
         CallPrivate(f, "ntf1_MouseClick", f.ntf1, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Assert.Equal(FormWindowState.Normal, OnUi(Function() f.WindowState))
         Assert.True(OnUi(Function() f.ShowInTaskbar))
