@@ -40,6 +40,7 @@ Public Class Form1
 #End Region
 
     Private BlnLogin As Boolean = False
+    Private BlnLoaded As Boolean = False 'Mono raises Load again when ShowInTaskbar changes
     Private BlnUploadPic As Boolean = False '照片正在上传
     Public BlnUploadVideo As Boolean = False
     Private BlnRefresh As Boolean = False  'True,刷新新浪,腾讯微博信息中,False,刷新已结束
@@ -232,6 +233,8 @@ Public Class Form1
 
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If BlnLoaded Then Exit Sub
+        BlnLoaded = True
         Try
             Me.Text = Me.Text & Ver
             Me.ntf1.Text = Me.Text

@@ -96,13 +96,14 @@ Public Class JobTests
     <Fact> Public Sub AutoRefreshShowsAPostMadeElsewhere()
         Dim f As KK.Form1 = LoggedIn()
         OnUi(Sub() f.rbtn1.Checked = True)
-        Dim posts As Integer = OnUi(Function() CInt(f.GroupBox2.Text.Substring(f.GroupBox2.Text.LastIndexOf(" ") + 1)))
         Dim other As New wb.WB("test")
         other.LoginQQ("10001", New KK.InIFile().QQpwd)
         Assert.Contains("成功", other.HttpPostQQ("elsewhere"))
+        Dim title As String = "广播 " & WeiboServer.Accounts.Find(Function(a) a.User = "10001").Posts
+        Assert.False(OnUi(Function() f.GroupBox2.Text.EndsWith(title)))
         OnUi(Sub() f.Timer1.Interval = 300)
         Try
-            Assert.True(WaitFor(Function() f.GroupBox2.Text.EndsWith("广播 " & (posts + 1))))
+            Assert.True(WaitFor(Function() f.GroupBox2.Text.EndsWith(title)))
         Finally
             OnUi(Sub() f.Timer1.Interval = 60000)
         End Try
@@ -113,7 +114,8 @@ Public Class JobTests
         Dim pic As String = Path.Combine(Path.GetTempPath, "kk_test.jpg")
         File.WriteAllBytes(pic, New Byte() {&HFF, &HD8, &HFF, &HD9})
         OnUi(Sub() f.tbMsg.Text = "photo")
-        MsgText(Sub() f.btnPic.PerformClick(), 1500)
+        Later(Sub() f.btnPic.PerformClick())
+        Threading.Thread.Sleep(1500)
         Process.Start("xdotool", "type --delay 20 " & pic).WaitForExit()
         Process.Start("xdotool", "key Return").WaitForExit()
         Assert.True(WaitFor(Function() f.tbMsg.Text = "photo#分享照片#"))
@@ -168,6 +170,24 @@ Public Class JobTests
         BossKey("q")
         Assert.True(OnUi(Function() f.Visible AndAlso KK.My.MyProject.Forms.AboutDialog.Visible))
         OnUi(Sub() KK.My.MyProject.Forms.AboutDialog.Close())
+
+        Dim saved As String = File.ReadAllText(Config)
+        Try
+            Dim d As KK.setupDialog = Setup()
+            OnUi(Sub()
+                     d.cb2.Text = "W"
+                     d.OK_Button.PerformClick()
+                 End Sub)
+            BossKey("q")
+            Assert.True(OnUi(Function() f.Visible))
+            BossKey("w")
+            Assert.False(OnUi(Function() f.Visible))
+            BossKey("w")
+            Assert.True(OnUi(Function() f.Visible))
+        Finally
+            File.WriteAllText(Config, saved)
+            OnUi(Sub() f.IntHotKey(Nothing))
+        End Try
     End Sub
 
     <Fact> Public Sub MinimiseGoesToTheTrayAndAClickBringsItBack()
@@ -179,6 +199,7 @@ Public Class JobTests
         CallPrivate(f, "ntf1_MouseClick", f.ntf1, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Assert.Equal(FormWindowState.Normal, OnUi(Function() f.WindowState))
         Assert.True(OnUi(Function() f.ShowInTaskbar))
+        Assert.Equal("KK微博群发 Ver1.30", OnUi(Function() f.Text))
     End Sub
 
     <Fact> Public Sub DebugButtonSendsASignedOAuthRequest()

@@ -42,6 +42,8 @@ Public Module Ui
     Public Function Fresh() As KK.Form1
         Start()
         Main = OnUi(Function()
+                        ' the old window's boss key goes with it
+                        If Main IsNot Nothing Then GetType(KK.Form1).GetProperty("KeyHook", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Main, Nothing)
                         KK.My.MyProject.Forms.Form1 = Nothing
                         KK.My.MyProject.Forms.Form1.Show()
                         Return KK.My.MyProject.Forms.Form1
@@ -58,7 +60,7 @@ Public Module Ui
         Dim f As KK.Form1 = Form()
         If Not OnUi(Function() f.btnSendMsg.Enabled) Then
             OnUi(Sub() f.btnLogin.PerformClick())
-            Assert.True(WaitFor(Function() f.btnSendMsg.Enabled AndAlso f.lbLog.Text = "更新腾讯微博信息完毕"))
+            Assert.True(WaitFor(Function() f.Timer1.Enabled AndAlso f.lbLog.Text = "更新腾讯微博信息完毕"))
         End If
         Return f
     End Function
@@ -74,7 +76,7 @@ Public Module Ui
     ''' <summary>Starts the action and answers the text of the message box it opens, "" for none.</summary>
     Public Function MsgText(ByVal a As Action, Optional ByVal ms As Integer = 5000) As String
         Dim text As String = ""
-        Pump.BeginInvoke(a)
+        Dim started As IAsyncResult = Pump.BeginInvoke(a)
         WaitFor(Function()
                     For Each f As Form In Application.OpenForms
                         If f.GetType.Name = "MessageBoxForm" Then
@@ -85,8 +87,13 @@ Public Module Ui
                     Next
                     Return False
                 End Function, ms)
+        started.AsyncWaitHandle.WaitOne(ms)
         Return text
     End Function
+
+    Public Sub Later(ByVal a As Action)
+        Pump.BeginInvoke(a)
+    End Sub
 
     Public Sub CallPrivate(ByVal o As Object, ByVal name As String, ByVal ParamArray args() As Object)
         OnUi(Sub() o.GetType.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args))
