@@ -593,21 +593,24 @@ Public Class Form1
         '-------------Check sina Weibo length--------------------End
 
         Dim strResult As String
+        Dim blnSuccess As Boolean = True
         strResult = WB1.HttpPostQQ(strTitle)
         If strResult.IndexOf("成功") >= 0 Then
             UpdateUI("lblog", "成功发布到腾讯微博")
         Else
+            blnSuccess = False
             UpdateUI("lblog", "发布到腾讯微博失败")
         End If
         strResult = WB1.HttpPostSina(strTitle)
         If strResult.IndexOf("""code"":""A00006"",""data""") >= 0 Then
             UpdateUI("lblog", "成功发布到新浪微博")
         Else
+            blnSuccess = False
             UpdateUI("lblog", "发布到新浪微博失败")
         End If
 
 
-        Me.tbMsg.Text = ""
+        If blnSuccess Then Me.tbMsg.Text = ""
 
         ReduceMemory()
     End Sub

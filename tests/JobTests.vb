@@ -152,6 +152,19 @@ Public Class JobTests
         Assert.Equal("", OnUi(Function() f.tbMsg.Text))
         Assert.Contains("qq 10001: hello both ", WeiboServer.Posts)
         Assert.Contains("sina kk@example.com: hello both ", WeiboServer.Posts)
+
+        Dim session As Net.CookieContainer = KK.Form1.WB1.SINAcc
+        KK.Form1.WB1.SINAcc = New Net.CookieContainer
+        Try
+            OnUi(Sub()
+                     f.tbMsg.Text = "not lost"
+                     f.btnSendMsg.PerformClick()
+                 End Sub)
+            Assert.Equal("发布到新浪微博失败", OnUi(Function() f.lbLog.Text))
+            Assert.Equal("not lost", OnUi(Function() f.tbMsg.Text))
+        Finally
+            KK.Form1.WB1.SINAcc = session
+        End Try
     End Sub
 
     <Fact> Public Sub AboutOpensAndClosingItClearsTheFlag()
