@@ -51,7 +51,7 @@ Public Class setupDialog
             If Not CheckInput() Then Exit Sub
 
             cfg.QQuser = tbQQ.Text.Trim
-            ' If the box was never clicked, it still holds the stored hash loaded by LoadConfig,
+            ' If the box was never clicked or typed into, it still holds the stored hash loaded by LoadConfig,
             ' so that value is kept rather than hashed again.
             If BlnQQpwdChanged Then cfg.QQpwd = md5_3(tbQQpwd.Text.Trim).ToUpper
             cfg.SINAuser = tbSinaUser.Text.Trim
@@ -309,6 +309,12 @@ Public Class setupDialog
     Private Sub tbQQpwd_MouseDown(sender As Object, e As MouseEventArgs) Handles tbQQpwd.MouseDown
         tbQQpwd.Text = ""
         BlnQQpwdChanged = True
+    End Sub
+    ''' <summary>
+    ''' Typing into the box, after tabbing to it, starts a new password as a click does.
+    ''' </summary>
+    Private Sub tbQQpwd_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbQQpwd.KeyPress
+        If Not BlnQQpwdChanged Then tbQQpwd_MouseDown(sender, Nothing)
     End Sub
     ''' <summary>
     ''' After a check found a new version, a click on its "点击下载" line opens the update page.

@@ -37,7 +37,13 @@ Public Class JobTests
 
             d = Setup()
             Assert.Equal("10002", OnUi(Function() d.tbQQ.Text))
-            OnUi(Sub() d.Cancel_Button.PerformClick())
+            OnUi(Sub()
+                     d.tbQQpwd.Focus()
+                     d.tbQQpwd.SelectAll()
+                 End Sub)
+            Process.Start("xdotool", "type --delay 50 newpass").WaitForExit()
+            OnUi(Sub() d.OK_Button.PerformClick())
+            Assert.Equal("0A04982506BFEEE2C1735269A6A2082D", New KK.InIFile().QQpwd)
         Finally
             File.WriteAllText(Config, saved)
             OnUi(Sub() Form().IntHotKey(Nothing))
