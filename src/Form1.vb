@@ -131,7 +131,7 @@ Public Class Form1
             SetWebbrowserCookie()
 
             AddHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted '自动跳转首页
-            WebBrowser1.Navigate(New Uri(WB1.QQhost))
+            Me.Invoke(New MethodInvoker(Sub() WebBrowser1.Navigate(New Uri(WB1.QQhost)))) 'the browser control belongs to the UI thread
             '登录成功自动更新博客
             UpdateUI("lblog", "更新腾讯微博信息,请等待...")
 
