@@ -130,6 +130,7 @@ Public Class Form1
             End If
             SetWebbrowserCookie()
 
+            RemoveHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted
             AddHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted '自动跳转首页
             Me.Invoke(New MethodInvoker(Sub() WebBrowser1.Navigate(New Uri(WB1.QQhost)))) 'the browser control belongs to the UI thread
             '登录成功自动更新博客
@@ -427,6 +428,7 @@ Public Class Form1
         If Me.rbtn1.Checked = False Or Not BlnLogin Then Exit Sub
         Blog = "腾讯"
         UpdateBlogInfo2()
+        RemoveHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted
         AddHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted
         WebBrowser1.Navigate(New Uri(WB1.QQhost))
     End Sub
@@ -439,6 +441,7 @@ Public Class Form1
             If Me.RadioButton1.Checked = False Or Not BlnLogin Then Exit Sub
             Blog = "新浪"
             UpdateBlogInfo2()
+            RemoveHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted
             AddHandler WebBrowser1.DocumentCompleted, AddressOf WebBrowser1DocumentCompleted
             WebBrowser1.Navigate(New Uri(WB1.SINAhost))
 
