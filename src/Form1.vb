@@ -682,7 +682,7 @@ Public Class Form1
                 .Accept = "*/*"
             End With
             resp = req.GetResponse
-            sr = New StreamReader(resp.GetResponseStream, Encoding.GetEncoding("UTF-8"))
+            sr = New StreamReader(resp.GetResponseStream, Encoding.GetEncoding(strgb))
             StrResponse = sr.ReadToEnd
             resp.Close()
         Catch ex As Exception
