@@ -93,6 +93,7 @@ Public Class setupDialog
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         Catch ex As Exception
+            MsgBox(ex.Message)
             Form1.Enabled = True
             Form1.Activate()
         End Try
