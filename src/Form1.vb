@@ -189,10 +189,10 @@ Public Class Form1
         ReduceMemory()
     End Sub
 
-#Region "tbMsg Event---------------- Private Sub tbMsg_KeyPress"
+#Region "tbMsg Event---------------- Private Sub tbMsg_MouseDown"
 
 
-    Public Sub tbMsg_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbMsg.MouseDown
+    Public Sub tbMsg_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbMsg.MouseDown
         If Me.tbMsg.Text = "140字微博" Then Me.tbMsg.Text = ""
     End Sub
 
