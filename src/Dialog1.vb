@@ -47,10 +47,10 @@ Public Class Dialog1
 
     Private Sub UpLoadVideo()
         Try
-            Dim queue As String = tbVideo.Text.Trim
+            Dim strVideoUrl As String = tbVideo.Text.Trim
             Form1.UpdateUI("lblog", "正在粘贴视频到腾讯微博,请等待")
             Form1.BlnUploadVideo = True
-            Form1.WB1.HttpPostVideoForQQ(queue)
+            Form1.WB1.HttpPostVideoForQQ(strVideoUrl)
 
             ' The Sina step runs only when the QQ step returned both a title and a link.
             If Form1.WB1.QQVideoTitle = "" Or Form1.WB1.QQVideoLink = "" Then
@@ -66,7 +66,7 @@ Public Class Dialog1
 
             Form1.UpdateUI("lblog", "正在粘贴视频到新浪微博,请等待")
             Form1.BlnUploadVideo = True
-            Form1.WB1.HttpPostVideoForSina(queue)
+            Form1.WB1.HttpPostVideoForSina(strVideoUrl)
 
             If Form1.WB1.SinaVideoLink = "" Then
                 MsgBox("不是有效新浪视频地址,请重新粘贴")

@@ -32,9 +32,9 @@ Public Class Form1
 
 
 #Region "output info to file ---------------- Shared Sub Log"
-    Public Shared Sub Log(ByVal strAAA As String)
+    Public Shared Sub Log(ByVal strInfo As String)
         Dim sw As New StreamWriter((Application.StartupPath + "\log.txt"), True) 'appendText ,false rewrite log.txt file
-        sw.WriteLine(Now & "   " & strAAA)
+        sw.WriteLine(Now & "   " & strInfo)
         sw.Close()
     End Sub
 #End Region
