@@ -486,7 +486,7 @@ Public Class Form1
 
     Private Sub UploadPic()
         Try
-            Me.WB1.QQPicLink = ""
+            WB1.QQPicLink = ""
             '-----------------------上传图片到腾讯微博---------Start
             UpdateUI("lblog", "正在粘贴图片到腾讯微博,请等待")
             Dim strresult1 As String

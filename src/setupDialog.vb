@@ -32,16 +32,15 @@ Public Class setupDialog
         Dim data As Byte() = hash.ComputeHash(System.Text.Encoding.Default.GetBytes(input))
         data = hash.ComputeHash(data)
         data = hash.ComputeHash(data)
-        Dim b As Integer, c As Integer
+        Dim b As Integer
         Dim s As String = ""
         For Each b In data
-            c = Convert.ToInt32(b)
-            i = c >> 4
+            i = b >> 4
             s = s & Hex(i).ToLower()
             ' Keeps the low nibble. For example, byte 171: 171 >> 4 = 10 gives "a", and (171 << 4
             ' And 255) = 176, >> 4 = 11 gives "b". Hex of a single nibble is always one character,
             ' so no padding is needed.
-            i = (c << 4 And 255) >> 4
+            i = (b << 4 And 255) >> 4
             s = s & Hex(i).ToLower()
         Next
         Return s.ToLower
@@ -358,8 +357,8 @@ Public Class setupDialog
             myMatch1 = myRegex1.Match(strPage)
             Dim Str As String = ""
             While myMatch1.Success
-                Dim Match0 As String = myMatch1.Groups(1).Value.Trim.ToString
-                Dim Match1 As String = myMatch1.Groups(2).Value.Trim.ToString
+                Dim Match0 As String = myMatch1.Groups(1).Value.Trim
+                Dim Match1 As String = myMatch1.Groups(2).Value.Trim
                 If Not Match0 = "" And Not Match1 = "" Then
                     Str = Match1.Replace("下载", "点击下载")
                     UpdateUI("lblogsetup", Str)
