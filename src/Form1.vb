@@ -696,14 +696,11 @@ Public Class Form1
 
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         Dim signer As New OAuth.OAuthBase
-        Dim sigType As OAuth.OAuthBase.SignatureTypes = OAuth.OAuthBase.SignatureTypes.HMACSHA1
         Dim outUrl As String = ""
         Dim oauth_consumer_key As String = "YOUR_CONSUMER_KEY"
-        Dim oauth_signatureMethod As String = "HMAC-SHA1"
 
         Dim oauth_timestamp As String = signer.GenerateTimeStamp
         Dim oauth_nonce As String = signer.GenerateNonce
-        Dim _oauth_version As String = "1.0"
         Dim oauth_token As String = ""
         Dim oauth_token_secret As String = ""
         Dim signature As String = signer.GenerateSignature(New Uri("http://api.t.sina.com.cn/oauth/request_token"), "http://callback.example", oauth_consumer_key, "", "", "", "GET", oauth_timestamp, oauth_nonce, OAuthBase.SignatureTypes.HMACSHA1, oauth_token, oauth_token_secret)
